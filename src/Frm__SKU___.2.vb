@@ -694,7 +694,7 @@ Partial Public Class Frm週間SKU売上数
         '店舗
         If gudt項目Data(1).mintFlag <> 0 Then
             If (gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11) Then
-                Call Frmｱｲﾃﾑ別ﾍﾞｽﾄ品番.sub店舗_範囲_To_集計(Me.mFrm集計明細)
+                Call BestItemForm.sub店舗_範囲_To_集計(Me.mFrm集計明細)
 
             ElseIf gintIni処理店舗 = 99999 Then
                 ' A store range of 0 to 99999 or wider is treated as all stores and sends no store
@@ -722,7 +722,7 @@ Partial Public Class Frm週間SKU売上数
 
             If gudt項目Data(6).mintFlag <> 0 Then
                 If (gudt項目Data(6).mintFlag = 10 Or gudt項目Data(6).mintFlag = 11) Then
-                    Call Frmｱｲﾃﾑ別ﾍﾞｽﾄ品番.subｱｲﾃﾑ_範囲_To_集計(Me.mFrm集計明細)
+                    Call BestItemForm.CollectItemRange(Me.mFrm集計明細)
 
                 Else
                     Me.mFrm集計明細.gPara基本(6).blnWhereFlag = True

@@ -592,10 +592,10 @@ Public Class Frm週間色別売上数
 
             '-- 店舗指定をする場合 2008/03/07
             If gudt項目Data(1).mintFlag <> 0 Then
-                ' Flags 10 and 11 hand store selection to Frmｱｲﾃﾑ別ﾍﾞｽﾄ品番 instead of a From/To
+                ' Flags 10 and 11 hand store selection to BestItemForm instead of a From/To
                 ' range.
                 If gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11 Then
-                    Frmｱｲﾃﾑ別ﾍﾞｽﾄ品番.sub店舗_範囲_To_集計(mFrm集計明細)
+                    BestItemForm.sub店舗_範囲_To_集計(mFrm集計明細)
                 Else
                     '--------------------
                     If gintIni処理店舗 = 99999 Then
@@ -623,7 +623,7 @@ Public Class Frm週間色別売上数
                 ' otherwise the 部門 From/To range is used.
                 If gudt項目Data(6).mintFlag <> 0 Then
                     If gudt項目Data(6).mintFlag = 10 Or gudt項目Data(6).mintFlag = 11 Then
-                        Frmｱｲﾃﾑ別ﾍﾞｽﾄ品番.subｱｲﾃﾑ_範囲_To_集計(mFrm集計明細)
+                        BestItemForm.CollectItemRange(mFrm集計明細)
                     Else
                         .gPara基本(6).blnWhereFlag = True
                         .gPara基本(6).lngFrom = CLng(gFrmﾌﾟﾘﾝﾄ範囲.txt部門From.Text)

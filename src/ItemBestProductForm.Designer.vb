@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class ItemBestProductForm
+Partial Class mFrmSK5006
 	Inherits System.Windows.Forms.Form
 
 	'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
@@ -24,7 +24,7 @@ Partial Class ItemBestProductForm
 	Private Sub InitializeComponent()
 		Me.SuspendLayout()
 		'
-		'ItemBestProductForm
+		'mFrmSK5006
 		'
 		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
 		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -35,7 +35,7 @@ Partial Class ItemBestProductForm
 		Me.KeyPreview = True
 		Me.MaximizeBox = False
 		Me.MinimizeBox = False
-		Me.Name = "ItemBestProductForm"
+		Me.Name = "mFrmSK5006"
 		Me.ShowIcon = False
 		Me.ShowInTaskbar = False
 		Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen

@@ -4,11 +4,11 @@ Option Explicit On
 ''' Host form that is disabled, has no control box and makes its window colour transparent. Load
 ''' prepares settings, connection and definitions; Shown runs the print-range dialog.
 ''' </summary>
-Public Class ItemBestProductForm
+Public Class mFrmSK5006
     '+++++実行ファイル作成時はコメント解除+++++
     Public Shared Sub Main()
         ' Runs the default instance, so this form's Load and Shown drive the whole program.
-        System.Windows.Forms.Application.Run(ItemBestProductForm)
+        System.Windows.Forms.Application.Run(mFrmSK5006)
     End Sub
     '-----実行ファイル作成時はコメント解除-----
 
@@ -1173,7 +1173,7 @@ Public Class ItemBestProductForm
     ''' Opens the calendar popup for a date box. gintIni週開始曜日 values 1 to 7 map to Sunday through
     ''' Saturday. Any other value keeps the calendar's own first day.
     ''' </summary>
-    Public Sub ShowCalendar(ByVal objDate As Object)
+    Public Sub subｶﾚﾝﾀﾞｰ処理(ByVal objDate As Object)
         Dim frmG As New mFrmMCalender
 
         With frmG
@@ -1259,7 +1259,7 @@ Public Class ItemBestProductForm
         Me.Refresh()
     End Sub
     ''' <summary>
-    ''' Writes yyyy/MM/dd, the layout that the slash stripping in ShowCalendar reads back as eight
+    ''' Writes yyyy/MM/dd, the layout that the slash stripping in subｶﾚﾝﾀﾞｰ処理 reads back as eight
     ''' digits.
     ''' </summary>
     Private Sub mclMCalender_Get(ByVal dtmOutdate As DateTime, ByVal objDate As Object)
