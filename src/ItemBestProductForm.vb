@@ -184,7 +184,8 @@ Public Class mFrmSK5006
 
         ' On failure the reader has already shown its message and closed the form. Exit Sub skips
         ' the master loads below.
-        If subXml_画面定義_Read() = False Then Me.Close() : Exit Sub
+        '使用不可のフォームは Mono では閉じられないので、閉じる前に使用可にする
+        If subXml_画面定義_Read() = False Then Me.Enabled = True : Me.Close() : Exit Sub
 
         gobjSystm.mbln有効(15) = True
         gobjSystm.subシステム_Clear_All()
@@ -222,6 +223,8 @@ Public Class mFrmSK5006
     ''' </summary>
     Private Sub FrmSK5006_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim intI As Integer
+        'Mono は Load で閉じたフォームにも Shown を起こす
+        If Me.IsDisposed Then Exit Sub
         With gFrmﾌﾟﾘﾝﾄ範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf Me.HandlePrintRangeShownGo
             AddHandler .Frmプリント範囲_Out, AddressOf Me.gFrmﾌﾟﾘﾝﾄ範囲_Out
@@ -335,6 +338,7 @@ Public Class mFrmSK5006
             ' Blocks until the dialog closes. Closing this form then triggers the FormClosed
             ' cleanup.
             .ShowDialog()
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub

@@ -33,10 +33,10 @@ Namespace cntFkeyPanel
 
         Public Sub New()
             Me.Size = New Size(1014, 99)
-            mlblMsg.SetBounds(2, 0, 1010, 36)
+            mlblMsg.SetBounds(2, 0, 1010, 44)                  'メッセージは 2 行まで
             mlblMsg.ForeColor = Color.Red
-            mlblMsg.Font = New Font(Me.Font.FontFamily, 11, FontStyle.Bold)
-            mpbr.SetBounds(2, 38, 1010, 10)
+            mlblMsg.Font = New Font(Me.Font.FontFamily, 10, FontStyle.Bold)
+            mpbr.SetBounds(2, 45, 1010, 5)
             Me.Controls.Add(mlblMsg)
             Me.Controls.Add(mpbr)
             For intI As Integer = 1 To 12

@@ -106,6 +106,8 @@ Friend Module TestProgram
     ' 既定インスタンスを作り直してもう一度 Load を通す。
     '---------------------------------------------------------------------
     Public Sub subStart()
+        '前のテストのメッセージボックス閉じを止める
+        If mtmrMsgBox IsNot Nothing Then subUI(Sub() mtmrMsgBox.Stop())
         subResetDb()
         If mblnStarted Then Return
         ' Mono の StartupPath はテストホストのフォルダーなので、初期設定ファイルをそこへ置き、
@@ -152,9 +154,13 @@ Friend Module TestProgram
     End Sub
 
     'メッセージボックスが出たら文言を記録して閉じる
+    '(次の subStart まで動く)
+    Private mtmrMsgBox As System.Windows.Forms.Timer
     Public Function fncCloseMsgBox() As List(Of String)
         Dim lst As New List(Of String)
         Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        If mtmrMsgBox IsNot Nothing Then mtmrMsgBox.Stop()
+        mtmrMsgBox = tmr
         AddHandler tmr.Tick, Sub()
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
                                      If frm.GetType.Name.Contains("MessageBox") Then
