@@ -364,6 +364,12 @@ Namespace Frmプリント範囲
         End Sub
 
         Private Sub sub項目_Leave(ByVal sender As Object, ByVal e As EventArgs)
+            '店舗を入力する行 (Flag 1) は入力した範囲の店舗名を名称欄へ (選択時と同じくカンマ区切り)
+            If CInt(sender.Tag) = 1 AndAlso gudt項目Data(1).mintFlag = 1 AndAlso mcnnMate IsNot Nothing AndAlso mcnnMate.State = ConnectionState.Open Then
+                Dim lngTo As Long = If(mtxtTo(1).Visible, CLng(Val(mtxtTo(1).Text)), CLng(Val(mtxtFrom(1).Text)))
+                mlblNm(1).Text = String.Join(",", fncSQL_Get(mcnnMate, "SELECT nm FROM tenpo WHERE kaisya = @p0 AND cd BETWEEN @p1 AND @p2 ORDER BY cd",
+                                                           mint会社, CInt(Val(mtxtFrom(1).Text)), CInt(lngTo)).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("nm"))))
+            End If
             RaiseEvent Frmプリント範囲_Lost(CInt(sender.Tag))
         End Sub
 
