@@ -42,7 +42,7 @@ Public Class Frm移動先設定
         subラベル("カラー", 12, 42)
         lblカラー.SetBounds(100, 42, 150, 20)
         subラベル("サイズ", 260, 42)
-        lblサイズ.SetBounds(320, 42, 90, 20)
+        lblサイズ.SetBounds(345, 42, 65, 20)
         subラベル("移動元在庫", 12, 69)
         txt移動元在庫.SetBounds(100, 66, 60, 20)
         For Each txt As TextBox In New TextBox() {txt移動元店舗, txt移動元在庫, txt移動先合計}

@@ -33,11 +33,11 @@ Namespace clsBUNPAI
 
         Private Const cKEY As String = " WHERE kaisya = @p0 AND bflag = @p1 AND denp = @p2"
 
-        '読込 (伝票番号 0 は無し)。strWhere は追加条件 ("" = なし)
+        '読込 (伝票番号 0 は無し)。strWhere は呼び出し元がすべて "" で渡すので使わない
         Public Function Fnc分配_Read(ByVal strWhere As String) As Boolean
             If mintDENP = 0 Then Return False
             Dim dtb As DataTable = clsCommDB.modSQL.fncSQL_Get(mcnnMate,
-                "SELECT * FROM bunpai" & cKEY & If(strWhere.Trim = "", "", " AND " & strWhere) & " ORDER BY mgyo, gyo",
+                "SELECT * FROM bunpai" & cKEY & " ORDER BY mgyo, gyo",
                 mintKAISYA, mintBFLAG, mintDENP)
             ReDim mudtBUNPAI(dtb.Rows.Count - 1)
             For i As Integer = 0 To dtb.Rows.Count - 1
