@@ -1824,16 +1824,10 @@ Partial Public Class Frm週間SKU売上数
         w_strBody = "週,"
         For i = 1 To Me.mdtb明細.Columns.Count - 1 Step 3
             If i = 1 Then
+                w_strBody &= "ＴＴＬ,,,"
+            ElseIf Mid(Me.mdtb明細.Columns(i).ColumnName, 2, 4) <> Mid(Me.mdtb明細.Columns(i - 3).ColumnName, 2, 4) Then
                 ' Column names are 売, 仕 or 在 followed by eight digits: characters 2 to 5 are the
                 ' colour and 6 to 9 the size. In "売00120003" that gives "0012" and "0003".
-                w_刈(0) = Mid(Me.mdtb明細.Columns(i).ColumnName, 2, 4)
-                w_row = gdtbカラー.Rows.Find(w_刈)
-                If w_row Is Nothing Then
-                    w_strBody = w_strBody & "* 未定義(" & Format(w_刈(0), "0000") & ") *,,,"
-                Else
-                    w_strBody = w_strBody & w_row("NM").ToString.TrimEnd & ",,,"
-                End If
-            ElseIf Mid(Me.mdtb明細.Columns(i).ColumnName, 2, 4) <> Mid(Me.mdtb明細.Columns(i - 3).ColumnName, 2, 4) Then
                 w_刈(0) = Mid(Me.mdtb明細.Columns(i).ColumnName, 2, 4)
                 w_row = gdtbカラー.Rows.Find(w_刈)
                 If w_row Is Nothing Then
@@ -1856,8 +1850,8 @@ Partial Public Class Frm週間SKU売上数
         End If
 
         'サイズ行
-        w_strBody = ","
-        For i = 1 To Me.mdtb明細.Columns.Count - 1 Step 3
+        w_strBody = ",,,,"
+        For i = 4 To Me.mdtb明細.Columns.Count - 1 Step 3
             w_刈(0) = Mid(Me.mdtb明細.Columns(i).ColumnName, 6, 4)
             w_row = gdtbサイズ.Rows.Find(w_刈)
             If w_row Is Nothing Then
@@ -1941,7 +1935,7 @@ Partial Public Class Frm週間SKU売上数
                 Case Else
                     w_strBody = "－４,"
             End Select
-            For i = 2 To Me.mdtb明細.Columns.Count - 1
+            For i = 1 To Me.mdtb明細.Columns.Count - 1
                 w_strBody = w_strBody & Me.mdtb明細.Rows(j).Item(i).ToString.TrimEnd
                 If (i < Me.mdtb明細.Columns.Count - 1) Then
                     w_strBody = w_strBody & ","

@@ -1619,9 +1619,9 @@ Public Class Frm週間色別売上数
             Return False
         End If
 
-        strWrite = "週,"
+        strWrite = "週,ＴＴＬ,,,"
         '-- 2013/06/03
-        For intCol = 1 To mdtb明細.Columns.Count - 1 Step 3
+        For intCol = 4 To mdtb明細.Columns.Count - 1 Step 3
 
             ' Mid(…, 2, 4) drops the leading 売 from each block's first column name, so 売0007 gives
             ' 0007.

@@ -925,7 +925,7 @@ Public Class RptSK5006SKU_Out
             Fields("仕入高").Value = Format(.Rows(0)("仕入高"), "#,##0")
             Fields("実売").Value = Format(.Rows(0)("実売"), "#,##0")
             Fields("粗利高").Value = Format(.Rows(0)("粗利高"), "#,##0")
-            Fields("回転日数1").Value = Format(.Rows(0)("回転日数2"), "#,##0.00")
+            Fields("回転日数1").Value = Format(.Rows(0)("回転日数1"), "#,##0.00")
             Fields("回転日数2").Value = Format(.Rows(0)("回転日数2"), "#,##0.00")
             Fields("消化率").Value = Format(.Rows(0)("消化率"), "#,##0.00")
         End With

@@ -20,8 +20,8 @@ Public Class StartTests
         Assert.Equal("レッド", gdtbカラー.Select("CD = 1")(0)("NM"))
         Assert.Equal("アイテム別ベスト品番", gudt項目Data(0).mstrMemo1.TrimEnd)
         Assert.Equal(10, gudt項目Data(1).mintFlag)
-        Assert.True(gFrmﾌﾟﾘﾝﾄ範囲.rbn1_1.Checked)
-        Assert.True(gFrmﾌﾟﾘﾝﾄ範囲.rbn3_2.Checked)
+        Assert.True(gudtRadioB項目Data(1).mblnchkNm1_Chk)
+        Assert.True(gudtRadioB項目Data(3).mblnchkNm2_Chk)
     End Sub
 
     <Fact>
