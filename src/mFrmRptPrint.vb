@@ -65,7 +65,8 @@ Public Class mFrmRptPrint
                 rpt.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
         End Select
 
-        Me.Close()
+        '呼出し元もモーダルのとき Close は閉じない (Mono) ので、DialogResult で閉じる
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
 End Class

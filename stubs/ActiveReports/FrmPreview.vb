@@ -54,7 +54,8 @@ Namespace DataDynamics.ActiveReports
         End Sub
 
         Private Sub btn閉じる_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn閉じる.Click
-            Me.Close()
+            '呼出し元もモーダルのとき Close は閉じない (Mono) ので、DialogResult で閉じる
+            Me.DialogResult = DialogResult.Cancel
         End Sub
 
         Private Sub FrmPreview_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
