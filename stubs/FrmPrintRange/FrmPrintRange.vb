@@ -468,7 +468,7 @@ Namespace Frmプリント範囲
                 frm.Left = pt.X : frm.Top = pt.Y
                 Dim str As String = txt.Text.Replace("/", "")
                 If IsNumeric(str) AndAlso IsDate(Format$(CLng(str), "0000/00/00")) Then
-                    frm.mclMCalender1.SelectionStart = CDate(Format$(CLng(str), "0000/00/00"))
+                    frm.mclMCalender1.SelectionEnd = CDate(Format$(CLng(str), "0000/00/00"))
                 End If
                 frm.ShowDialog(Me)
                 If frm.mblnOutFlag Then txt.Text = Format$(frm.mdtmOutDate, "yyyy/MM/dd")

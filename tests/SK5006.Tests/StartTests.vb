@@ -203,4 +203,29 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub 基準日のカレンダーで選んだ日を入れる()
+        subStart()
+        subUI(Sub()
+                  Dim txt As New TextBox With {.Text = "2026/12/01"}
+                  Dim day開始 As Day, dtm開いた日 As Date
+                  Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+                  AddHandler tmr.Tick, Sub()
+                                           For Each frm As mFrmMCalender In Application.OpenForms.OfType(Of mFrmMCalender).ToList
+                                               tmr.Stop()
+                                               day開始 = frm.mclMCalender1.FirstDayOfWeek
+                                               dtm開いた日 = frm.mclMCalender1.SelectionStart
+                                               frm.mclMCalender1.Controls.OfType(Of Button).First(Function(b) b.Text = "17").PerformClick()
+                                           Next
+                                       End Sub
+                  tmr.Start()
+                  gintTag = 65
+                  fncHost().subｶﾚﾝﾀﾞｰ処理(txt)
+                  '週の始まりは月曜 (初期設定 2)、開いた日は基準日
+                  Assert.Equal(Day.Monday, day開始)
+                  Assert.Equal(#12/1/2026#, dtm開いた日)
+                  Assert.Equal("2026/12/17", txt.Text)
+              End Sub)
+    End Sub
+
 End Class
