@@ -209,6 +209,20 @@ Namespace clsCommDB
             Return dtb
         End Function
 
+        'CD (Integer)・NM の一覧を dt に詰める (列が無ければ作る)
+        Friend Function fncCDNM_Get(ByRef dt As DataTable, ByVal cnn As NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objPara() As Object) As Boolean
+            If dt Is Nothing Then dt = New DataTable
+            dt.Clear()
+            If dt.Columns.Count = 0 Then
+                dt.Columns.Add("CD", GetType(Integer))
+                dt.Columns.Add("NM", GetType(String))
+            End If
+            For Each dr As DataRow In fncSQL_Get(cnn, strSQL, objPara).Rows
+                dt.Rows.Add(CInt(dr("cd")), CStr(dr("nm")))
+            Next
+            Return dt.Rows.Count > 0
+        End Function
+
         Friend Function fncSQL_Exec(ByVal cnn As NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objPara() As Object) As Integer
             Using cmd As NpgsqlCommand = fncCmd(cnn, strSQL, objPara)
                 Return cmd.ExecuteNonQuery()

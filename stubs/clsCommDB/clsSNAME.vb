@@ -11,17 +11,7 @@ Namespace clsSNAME
 
         '名称一覧 (CD 順): 列 CD (Int32), NM
         Public Function fncSNAME_DataTable_Get_NM(ByRef dt As DataTable) As Boolean
-            If dt Is Nothing Then dt = New DataTable
-            dt.Clear()
-            If dt.Columns.Count = 0 Then
-                dt.Columns.Add("CD", GetType(Integer))
-                dt.Columns.Add("NM", GetType(String))
-            End If
-            For Each dr As DataRow In clsCommDB.modSQL.fncSQL_Get(mcnnMate, "SELECT cd, nm FROM sname WHERE kaisya = @p0 AND main = @p1 ORDER BY cd",
-                                                                  mintKaisya, mintMain).Rows
-                dt.Rows.Add(CInt(dr("cd")), CStr(dr("nm")))
-            Next
-            Return dt.Rows.Count > 0
+            Return clsCommDB.modSQL.fncCDNM_Get(dt, mcnnMate, "SELECT cd, nm FROM sname WHERE kaisya = @p0 AND main = @p1 ORDER BY cd", mintKaisya, mintMain)
         End Function
     End Class
 

@@ -23,16 +23,7 @@ Namespace clsTENPO
 
         '店舗一覧 (CD 順): 列 CD (Integer), NM
         Public Function fncSQL_DataTable_DataGridIndex_Get(ByRef dt As DataTable) As Boolean
-            If dt Is Nothing Then dt = New DataTable
-            dt.Clear()
-            If dt.Columns.Count = 0 Then
-                dt.Columns.Add("CD", GetType(Integer))
-                dt.Columns.Add("NM", GetType(String))
-            End If
-            For Each dr As DataRow In clsCommDB.modSQL.fncSQL_Get(mcnnMate, "SELECT cd, nm FROM tenpo WHERE kaisya = @p0 ORDER BY cd", mintKAISYA).Rows
-                dt.Rows.Add(CInt(dr("cd")), CStr(dr("nm")))
-            Next
-            Return dt.Rows.Count > 0
+            Return clsCommDB.modSQL.fncCDNM_Get(dt, mcnnMate, "SELECT cd, nm FROM tenpo WHERE kaisya = @p0 ORDER BY cd", mintKAISYA)
         End Function
 
         '店舗取得 (キー: mudtTENPO(0).mintKAISYA, mintCD)
