@@ -219,8 +219,9 @@ Namespace GrapeCity.Win.ElTabelle
         End Sub
     End Class
 
-    Public Class TCells
-        Private ReadOnly mTpl As Template
+    ' データセルと列ヘッダーが共有する列数
+    Public MustInherit Class TColumns
+        Protected ReadOnly mTpl As Template
         Friend Sub New(ByVal tpl As Template)
             mTpl = tpl
         End Sub
@@ -232,6 +233,13 @@ Namespace GrapeCity.Win.ElTabelle
                 mTpl.ColumnCount = value
             End Set
         End Property
+    End Class
+
+    Public Class TCells
+        Inherits TColumns
+        Friend Sub New(ByVal tpl As Template)
+            MyBase.New(tpl)
+        End Sub
         Default Public ReadOnly Property Item(ByVal column As Integer, ByVal row As Integer) As TCell
             Get
                 mTpl.subEnsure(column, 0)
@@ -298,18 +306,10 @@ Namespace GrapeCity.Win.ElTabelle
 
     ' 列ヘッダー (テンプレートの列数を共有する)
     Public Class ColumnHeaderCells
-        Private ReadOnly mTpl As Template
+        Inherits TColumns
         Friend Sub New(ByVal tpl As Template)
-            mTpl = tpl
+            MyBase.New(tpl)
         End Sub
-        Public Property MaxColumns() As Integer
-            Get
-                Return mTpl.ColumnCount
-            End Get
-            Set(ByVal value As Integer)
-                mTpl.ColumnCount = value
-            End Set
-        End Property
         Default Public ReadOnly Property Item(ByVal column As Integer, ByVal row As Integer) As HeaderCell
             Get
                 Return mTpl.fncHead(column, row)
