@@ -169,7 +169,7 @@ Public Class BestItemForm
                     gdtb明細 = mdtb明細
 
                     cFrmRptPrintItem.ShowDialog()
-                    cFrmRptPrintItem = Nothing
+                    cFrmRptPrintItem.Dispose()
 
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
@@ -189,7 +189,7 @@ Public Class BestItemForm
                     gdtb合計 = mdtb合計
                     gdtb明細 = mdtb明細
                     cFrmRptPrintItem.ShowDialog()
-                    cFrmRptPrintItem = Nothing
+                    cFrmRptPrintItem.Dispose()
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
 
@@ -217,7 +217,7 @@ Public Class BestItemForm
                         gdtb合計 = mdtb合計
                         gdtb明細 = mdtb明細
                         cFrmRptPrintItem.ShowDialog()
-                        cFrmRptPrintItem = Nothing
+                        cFrmRptPrintItem.Dispose()
                         gdtb合計 = Nothing
                         gdtb明細 = Nothing
                     End If
@@ -1179,7 +1179,7 @@ Public Class BestItemForm
             'フォーム表示
 
             cFrmSKU.ShowDialog()
-            cFrmSKU = Nothing
+            cFrmSKU.Dispose()
         Else
             Dim cFrmSKU As New Frm週間SKU売上数
 
@@ -1190,7 +1190,7 @@ Public Class BestItemForm
             'フォーム表示
 
             cFrmSKU.ShowDialog()
-            cFrmSKU = Nothing
+            cFrmSKU.Dispose()
         End If
 
         CntFP.mcntFPstrMsg = ""

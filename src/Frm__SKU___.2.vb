@@ -344,7 +344,7 @@ Partial Public Class Frm週間SKU売上数
         Me.txt基準日.Text = gFrmﾌﾟﾘﾝﾄ範囲.txt日付From.Text
 
         '処理集計（表示）----------------------------------------------------
-        Call Me.fnc明細集計()
+        If Me.fnc明細集計() = False Then Exit Sub
 
         Me.mrs表6明細.MRows(0).BackColor = gColBTTL
 
@@ -418,7 +418,7 @@ Partial Public Class Frm週間SKU売上数
 
 
                     w_prevClass.ShowDialog()
-                    w_prevClass = Nothing
+                    w_prevClass.Dispose()
 
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
@@ -449,7 +449,7 @@ Partial Public Class Frm週間SKU売上数
                     gdtb明細 = Me.mdtb明細
 
                     w_prevClass.ShowDialog()
-                    w_prevClass = Nothing
+                    w_prevClass.Dispose()
 
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
@@ -494,7 +494,7 @@ Partial Public Class Frm週間SKU売上数
                         gdtb明細 = Me.mdtb明細
 
                         w_prevClass.ShowDialog()
-                        w_prevClass = Nothing
+                        w_prevClass.Dispose()
 
                         gdtb合計 = Nothing
                         gdtb明細 = Nothing
@@ -1437,7 +1437,7 @@ Partial Public Class Frm週間SKU売上数
 
         w_Frm224.ShowDialog()
 
-        w_Frm224 = Nothing
+        w_Frm224.Dispose()
 
 
         With CntFP
@@ -1875,7 +1875,7 @@ Partial Public Class Frm週間SKU売上数
         ' Writes one set of three item names per triple, with no comma after the last.
         For i = 2 To Me.mdtb明細.Columns.Count - 1 Step 3
             w_strBody = w_strBody & gudt項目Data(69).mstrName.TrimEnd & "," & gudt項目Data(68).mstrName.TrimEnd & "," & gudt項目Data(70).mstrName.TrimEnd
-            If i < Me.mdtb明細.Columns.Count - 1 Then
+            If i + 1 < Me.mdtb明細.Columns.Count - 1 Then
                 w_strBody &= ","
             End If
         Next

@@ -307,7 +307,7 @@ Set_siten:
 
         CntFP.cntsubFP_Disp(1) 'subファンクションキーの表示
 
-        fnc明細集計()
+        If fnc明細集計() = False Then Exit Sub
 
         mrs表9明細.MRows(0).BackColor = gColBTTL
 
@@ -441,16 +441,16 @@ Set_siten:
                                     gobjCommDB.FncGET_MSG(157, 20)
                                     CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1 & gobjCommDB.mstrMsg_2
                                     CntFP.cntsubFP_Disp(5)
-                                    ' A failed write stops the loop and rows not yet reached stay
-                                    ' unwritten, but the clean-up below still runs.
+                                    ' A failed write stops the loop; intPage keeps the failed row,
+                                    ' and that row and those not yet reached stay for the next run.
                                     Exit For
                                 End If
                             End If
                         Next
 
-                        ' Runs backwards so removing a row does not shift rows still to be
-                        ' checked. Only zero-quantity rows are dropped.
-                        For intPage = mobj移動先設定.gdtb移動.Rows.Count - 1 To 0 Step -1
+                        ' Runs backwards from the last row handled, so removing a row does not
+                        ' shift rows still to be checked. Only zero-quantity rows are dropped.
+                        For intPage = intPage - 1 To 0 Step -1
                             If CInt(mobj移動先設定.gdtb移動.Rows(intPage)("移動入")) = 0 Then
                                 mdrw = mobj移動先設定.gdtb移動.Rows(intPage)
                                 mobj移動先設定.gdtb移動.Rows.Remove(mdrw)

@@ -402,8 +402,8 @@ CheckOK:
         Me.txt基準日.Text = Format(mint基準日, "0000/00/00")
 
         ' Stores and the ＴＴＬ row already exist from Load. Columns are added during the
-        ' aggregation.
-        fnc明細集計()
+        ' aggregation. With no data the form is already closed.
+        If fnc明細集計() = False Then Exit Sub
 
         Dim intCnt As Integer
 
@@ -496,7 +496,7 @@ CheckOK:
                 ' throws if the text is not numeric.
                 frmダイアログ.mint基準日 = CInt(Replace(txt基準日.Text, "/", ""))
                 frmダイアログ.ShowDialog()
-                frmダイアログ = Nothing
+                frmダイアログ.Dispose()
                 Me.CntFP.mcntFPstrMsg = ""
                 Me.CntFP.cntsubFP_Disp(5)
 
@@ -513,7 +513,7 @@ CheckOK:
                 frmダイアログ2.ProSelRow = SelRow
                 frmダイアログ2.mint基準日 = CInt(Replace(txt基準日.Text, "/", ""))
                 frmダイアログ2.ShowDialog()
-                frmダイアログ2 = Nothing
+                frmダイアログ2.Dispose()
                 Me.CntFP.mcntFPstrMsg = ""
                 Me.CntFP.cntsubFP_Disp(5)
 

@@ -69,8 +69,8 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
     Dim mintJigyobu() As Integer
     ''' <summary>
     ''' mdtb明細 row indexes of the stores with 部課CD 1 (head office). Only mintJLine(0) is used for
-    ''' the stock limit and the allocation records. Several places index it without a check, so at
-    ''' least one such store must be listed.
+    ''' the stock limit and the allocation records. Several places index it without a check, so the
+    ''' aggregation closes the form when no such store is listed.
     ''' </summary>
     Dim mintJLine() As Integer
     ''' <summary>
@@ -482,8 +482,9 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
         ' [F1]:F表示,[F3],[F5]:F表示
         CntFP.cntsubFP_Disp(1)
         ' Runs after the key panel is set up, since it drives the panel's message and progress
-        ' bar. It must also run before the row colouring below, which needs the bound rows.
-        Call fnc明細集計()
+        ' bar. It must also run before the row colouring below, which needs the bound rows. With no
+        ' data the form is already closed and nothing is left to colour.
+        If fnc明細集計() = False Then Exit Sub
 
         Me.mrs表8明細.MRows(0).BackColor = gColBTTL
         ' Head-office rows are coloured and locked; their Ｆ values are filled by the stock check,
@@ -548,6 +549,10 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
                     For intCol = 4 To mdtb明細.Columns.Count - 1 Step 3
                         mdtb明細.Rows(intI).Item(intCol) = 0
                     Next
+                Next
+                ' With nothing allocated the TTL Ｆ is again the first head-office row's 在.
+                For intCol = 4 To mdtb明細.Columns.Count - 1 Step 3
+                    mdtb明細.Rows(0).Item(intCol) = mdtb明細.Rows(mintJLine(0)).Item(intCol - 1)
                 Next
 
                 Me.mrs表8明細.Redraw = True
@@ -711,9 +716,9 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
                                         gobjCommDB.FncGET_MSG(157, 20)
                                         Me.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1 & gobjCommDB.mstrMsg_2
                                         Me.CntFP.cntsubFP_Disp(5)
-                                        ' Leaves only the store loop; the next SKU block is still
-                                        ' processed.
-                                        Exit For
+                                        ' Leaves both loops, so the error stays shown and no later
+                                        ' SKU block is written.
+                                        Exit Select
                                     End If
                                 End If
                             End If
@@ -1057,8 +1062,9 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
             Me.CntFP.mcntFPintPbar(1) += intPbar \ 2
             Me.CntFP.cntsubFP_Disp(6)
 
-            ' With no data, a message is shown, the form is closed and False is returned.
-            If mdtbTTL.Rows.Count = 0 Then
+            ' With no data, or no head-office row to allocate from, a message is shown, the form is
+            ' closed and False is returned.
+            If mdtbTTL.Rows.Count = 0 OrElse mintJLine Is Nothing Then
                 gobjCommDB.FncGET_MSG(15, 0)
                 MsgBox(gobjCommDB.mstrMsg_1, , "確認")
                 Me.Close()

@@ -373,8 +373,8 @@ Public Class Frm店間移動表
 
         CntFP.cntsubFP_Disp(1)
 
-        'データ取得
-        fnc明細集計()
+        'データ取得 (データなしはフォームを閉じて終了)
+        If fnc明細集計() = False Then Exit Sub
 
         mrs表5明細.MRows(0).BackColor = gColBTTL
         If mintJigyobu IsNot Nothing Then
@@ -461,12 +461,13 @@ Public Class Frm店間移動表
 
                         Dim blnExistence As Boolean '存在チェック用
                         Dim blnResult As Boolean    '処理結果
+                        Dim i As Integer            '処理行
 
                         ' Each transfer row becomes one distribution record. Quantity 0 deletes an
                         ' existing record, any other quantity updates or inserts it. The first
                         ' failed write shows a message and stops the loop. Rows already written
                         ' stay written.
-                        For i As Integer = 0 To mobj移動先設定.gdtb移動.Rows.Count - 1
+                        For i = 0 To mobj移動先設定.gdtb移動.Rows.Count - 1
                             .mintKAISYA = gintIni会社
                             .mintBFLAG = 4
                             .mintSDATE = gobjCommDB.mintSYSDATE
@@ -546,9 +547,10 @@ Public Class Frm店間移動表
                             End If
                         Next i
                         'データ再表示
-                        For i As Integer = mobj移動先設定.gdtb移動.Rows.Count - 1 To 0 Step -1
-                            ' Rows with quantity 0 are dropped after the run. The loop walks
-                            ' backwards so a removal does not shift rows still to be visited.
+                        For i = i - 1 To 0 Step -1
+                            ' Rows with quantity 0 up to the last row handled (a failed row and
+                            ' those after it stay) are dropped. The loop walks backwards so a
+                            ' removal does not shift rows still to be visited.
                             If CInt(mobj移動先設定.gdtb移動.Rows(i)("移動入")) = 0 Then
                                 Dim dataDR As DataRow
                                 dataDR = mobj移動先設定.gdtb移動.Rows(i)

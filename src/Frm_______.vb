@@ -253,8 +253,9 @@ Public Class Frm週間色別売上数
         ' txt基準日 must be filled before fnc明細集計, which reads it for the weekly passes.
         txt基準日.Text = gFrmﾌﾟﾘﾝﾄ範囲.txt日付From.Text
 
-        ' The result is not checked; on no data the form has already been closed.
+        ' On no data the form has already been closed.
         If fnc明細集計() = False Then
+            Exit Sub
         End If
 
         ' The TTL row is colored after binding; each rebuild repeats this once DataSource is set
@@ -339,8 +340,8 @@ Public Class Frm週間色別売上数
                     gdtb明細 = mdtb明細
                     '-- end
                     mFrmRptPrint.ShowDialog()
-                    ' mFrmRptPrint is created once per key press and dropped after its single use.
-                    mFrmRptPrint = Nothing
+                    ' mFrmRptPrint is created once per key press and disposed after its single use.
+                    mFrmRptPrint.Dispose()
                     '-- 2013/06/03 add
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
@@ -367,7 +368,7 @@ Public Class Frm週間色別売上数
                     gdtb明細 = mdtb明細
                     '------------------------
                     mFrmRptPrint.ShowDialog()
-                    mFrmRptPrint = Nothing
+                    mFrmRptPrint.Dispose()
                     gdtb合計 = Nothing
                     gdtb明細 = Nothing
 
@@ -406,7 +407,7 @@ Public Class Frm週間色別売上数
                         gdtb合計 = mdtb合計
                         gdtb明細 = mdtb明細
                         mFrmRptPrint.ShowDialog()
-                        mFrmRptPrint = Nothing
+                        mFrmRptPrint.Dispose()
                         gdtb合計 = Nothing
                         gdtb明細 = Nothing
                     End If
@@ -1272,7 +1273,7 @@ Public Class Frm週間色別売上数
         Frm店別色別売上在庫数.ProSelRow = SelRow
         Frm店別色別売上在庫数.mint基準日 = CInt(Replace(txt基準日.Text, "/", ""))  '2013/0903 追加
         Frm店別色別売上在庫数.ShowDialog()
-        Frm店別色別売上在庫数 = Nothing
+        Frm店別色別売上在庫数.Dispose()
 
         CntFP.mcntFPstrMsg = ""
         CntFP.cntsubFP_Disp(5)
@@ -1656,7 +1657,7 @@ Public Class Frm週間色別売上数
             strWrite = strWrite & gudt項目Data(69).mstrName.TrimEnd & "," & _
                                   gudt項目Data(68).mstrName.TrimEnd & "," & _
                                   gudt項目Data(70).mstrName.TrimEnd
-            If intCol < mdtb明細.Columns.Count - 1 Then
+            If intCol + 2 < mdtb明細.Columns.Count - 1 Then
                 strWrite = strWrite & ","
             End If
         Next intCol

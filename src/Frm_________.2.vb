@@ -366,7 +366,7 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
 
     ' The grid has rows only after fnc明細集計 binds the table, so colouring and disabling the rows
     ' must come after it.
-    fnc明細集計()
+    If fnc明細集計() = False Then Exit Sub
 
     mrs表4明細.MRows(0).BackColor = gColBTTL
     ' Head-office rows are disabled so their Ｆ cannot be typed in; the changing handler maintains
@@ -416,6 +416,10 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
           For nintCount2 = 4 To mdtb明細.Columns.Count - 1 Step 3
             mdtb明細.Rows(nintCount1)(nintCount2) = 0
           Next
+        Next
+        ' With nothing allocated the TTL Ｆ is again the first head-office row's 在.
+        For nintCount2 = 4 To mdtb明細.Columns.Count - 1 Step 3
+          mdtb明細.Rows(0)(nintCount2) = mdtb明細.Rows(mintJLine(0))(nintCount2 - 1)
         Next
 
         mrs表4明細.Redraw = True
@@ -557,7 +561,7 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
                     mintﾘﾀｰﾝ = gobjCommDB.FncGET_MSG(157, 20)
                     CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1 & gobjCommDB.mstrMsg_2
                     CntFP.cntsubFP_Disp(5)
-                    Exit For
+                    Exit Select
                   End If
 
                 End If
@@ -872,8 +876,9 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
     CntFP.mcntFPintPbar(1) += (mintTMP \ 2)
     CntFP.cntsubFP_Disp(6)
 
-    ' With no data a message is shown, the form closes and False is returned.
-    If mdtbTTL.Rows.Count = 0 Then
+    ' With no data, or no head-office row to allocate from, a message is shown, the form closes and
+    ' False is returned.
+    If mdtbTTL.Rows.Count = 0 OrElse mintJLine Is Nothing Then
       gobjCommDB.FncGET_MSG(15, 0)
       MsgBox(gobjCommDB.mstrMsg_1, , "確認")
       Me.Close()

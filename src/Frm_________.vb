@@ -422,7 +422,7 @@ NEXT_TENPO:
         txt基準日.Text = Format(mint基準日, "0000/00/00")
         ' SelRow must have been set through ProSelRow before the form is shown, because fnc明細集計
         ' reads SelRow.Table at once.
-        fnc明細集計()
+        If fnc明細集計() = False Then Exit Sub
 
         mrs表3明細.MRows(0).BackColor = gColBTTL
         ' mintJigyobu holds row indices in mdtb明細, so these rows line up only while the grid shows
@@ -512,7 +512,7 @@ NEXT_TENPO:
                 ' not numeric.
                 frmP.mint基準日 = CInt(Replace(txt基準日.Text, "/", ""))
                 frmP.ShowDialog()
-                frmP = Nothing
+                frmP.Dispose()
                 CntFP.mcntFPstrMsg = ""
                 CntFP.cntsubFP_Disp(5)
             Case F店間移動
@@ -527,7 +527,7 @@ NEXT_TENPO:
                 frmP2.ProSelRow = SelRow ' 選択行（レコード）を受渡し
                 frmP2.mint基準日 = CInt(Replace(txt基準日.Text, "/", ""))
                 frmP2.ShowDialog()
-                frmP2 = Nothing
+                frmP2.Dispose()
                 CntFP.mcntFPstrMsg = ""
                 CntFP.cntsubFP_Disp(5)
             Case F表示
@@ -795,7 +795,7 @@ NEXT_TENPO:
         CntFP.mcntFPintPbar(1) += rtn \ 2
         CntFP.cntsubFP_Disp(6)
 
-        ' Me.Close only requests closing; the statements after the call in the caller still run.
+        ' Me.Close only requests closing; the caller stops on False.
         If mdtbTTL.Rows.Count = 0 Then
             gobjCommDB.FncGET_MSG(15, 0)
             MsgBox(gobjCommDB.mstrMsg_1, MsgBoxStyle.OkOnly, "確認")

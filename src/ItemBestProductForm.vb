@@ -1208,10 +1208,10 @@ Public Class mFrmSK5006
                     .Left = gudt項目Data(65).mintPosX + 277 + 2
                     ' Slashes are removed, the digits are read as an Integer and laid out as
                     ' 0000/00/00 before IsDate checks them. 12345678 becomes "1234/56/78", which
-                    ' is not a date, so the start date is used. An empty or non-numeric box makes
-                    ' CInt throw before IsDate is reached.
-                    If IsDate(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
+                    ' is not a date, so the start date is used. An empty or non-numeric box reads
+                    ' as 0, which is not a date either.
+                    If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
+                        .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(Int(gintSTART_Date), "0000/00/00")
                     End If
@@ -1220,8 +1220,8 @@ Public Class mFrmSK5006
 
                     .Top = gudt項目Data(71).mintPosY + 21 + 5
                     .Left = gudt項目Data(71).mintPosX + 277 + 10
-                    If IsDate(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
+                    If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
+                        .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(Int(gintSTART_Date), "0000/00/00")
                     End If
@@ -1230,8 +1230,8 @@ Public Class mFrmSK5006
 
                     .Top = gudt項目Data(89).mintPosY + 21 + 2
                     .Left = gudt項目Data(89).mintPosX + 277 + 2
-                    If IsDate(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
+                    If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
+                        .mclMCalender1.SelectionEnd = Format$(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
@@ -1241,8 +1241,8 @@ Public Class mFrmSK5006
 
                     .Top = gudt項目Data(95).mintPosY + 21 + 5
                     .Left = gudt項目Data(95).mintPosX + 277 + 10
-                    If IsDate(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(Format$(CInt(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
+                    If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
+                        .mclMCalender1.SelectionEnd = Format$(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
@@ -1260,6 +1260,7 @@ Public Class mFrmSK5006
                 Me.SelectNextControl(ActiveControl, False, True, True, True)
             End If
         End With
+        frmG.Dispose()
         Me.Refresh()
     End Sub
     ''' <summary>
@@ -1299,7 +1300,7 @@ Public Class mFrmSK5006
                     ' Settings dialog is modal. The footer is redrawn in mode 1 when it returns.
                     objFrmSK5006_設定 = New FrmSK5006_設定
                     objFrmSK5006_設定.ShowDialog()
-                    objFrmSK5006_設定 = Nothing
+                    objFrmSK5006_設定.Dispose()
                     .CntFP.cntsubFP_Disp(1)
                 Case 1
                     '終了の場合は、続行しない。
@@ -1381,7 +1382,7 @@ Public Class mFrmSK5006
                     objFrmSK5006 = New BestItemForm
                     objFrmSK5006.ShowDialog()
 
-                    objFrmSK5006 = Nothing
+                    objFrmSK5006.Dispose()
             End Select
 
         End With

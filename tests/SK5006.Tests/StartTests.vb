@@ -225,6 +225,11 @@ Public Class StartTests
                   Assert.Equal(Day.Monday, day開始)
                   Assert.Equal(#12/1/2026#, dtm開いた日)
                   Assert.Equal("2026/12/17", txt.Text)
+                  '日付でない文字は起動日で開く
+                  txt.Text = "12/ab"
+                  tmr.Start()
+                  fncHost().subｶﾚﾝﾀﾞｰ処理(txt)
+                  Assert.Equal(Date.ParseExact(gintSTART_Date.ToString, "yyyyMMdd", Nothing), dtm開いた日)
               End Sub)
     End Sub
 

@@ -9,14 +9,14 @@ Imports Xunit
 Public Class TransferTests
 
     '店舗画面の F10 / F11 と同じく選択行と基準日を渡して開く
-    Private Function fncOpen(ByVal typ As Type, ByVal strHinban As String) As Form
+    Private Function fncOpen(ByVal typ As Type, ByVal strHinban As String, Optional ByVal intGroup As Integer = 0) As Form
         Dim frm As Form = Nothing
         subUI(Sub()
                   gFrmﾌﾟﾘﾝﾄ範囲.rbn2_2.Checked = True
                   With gFrmﾌﾟﾘﾝﾄ範囲.gFrm店舗選択
                       .sub読込(gobjCommDB.mcnnMate, gintIni会社)
                       .sub選択解除()
-                      .mudtGROUP_SET(0).blnGSEL = True
+                      .mudtGROUP_SET(intGroup).blnGSEL = True
                   End With
                   Dim dtb As New DataTable
                   dtb.Columns.Add("品番", GetType(String))
@@ -88,6 +88,18 @@ Public Class TransferTests
         fncCall(frm, strGrid & "_Click", mrs, New MClickEventArgs)
     End Sub
 
+    '分配の strEvent (INSERT か DELETE) を strWhen に合う行でデータベースのエラーにする。Nothing なら戻す
+    Private Sub subDbError(Optional ByVal strEvent As String = Nothing, Optional ByVal strWhen As String = Nothing)
+        subSQL("DROP TRIGGER IF EXISTS 書込エラー ON bunpai")
+        If strEvent Is Nothing Then Return
+        subSQL("CREATE OR REPLACE FUNCTION 書込エラー() RETURNS trigger LANGUAGE plpgsql AS $$BEGIN RAISE EXCEPTION '書込エラー'; END$$;" &
+               "CREATE TRIGGER 書込エラー BEFORE " & strEvent & " ON bunpai FOR EACH ROW WHEN (" & strWhen & ") EXECUTE FUNCTION 書込エラー()")
+    End Sub
+
+    Private Function fncMsg(ByVal frm As Form) As String
+        Return CType(frm.GetType.GetProperty("CntFP", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm), cntFkeyPanel.cntFkeyPanel).mcntFPstrMsg
+    End Function
+
     Private Function fncBunpai(ByVal intBflag As Integer) As String
         Return CStr(fncScalar("SELECT COALESCE(string_agg(tenpo || '>' || outtenpo || ':' || colono || '/' || sizeno || '=' || kosu, ' ' ORDER BY outtenpo), '') FROM bunpai WHERE bflag = " & intBflag))
     End Function
@@ -114,6 +126,44 @@ Public Class TransferTests
                   frm.Close()
               End Sub)
         Assert.Equal("1>11:" & strSKU & "=3", fncBunpai(3))
+    End Sub
+
+    '選んだグループ (大阪) に本部がなければ、配分元がないので該当データなしで閉じる
+    <Theory>
+    <InlineData(GetType(Frm本部在庫ﾌｫﾛｰ表))>
+    <InlineData(GetType(Frm本部SKU在庫ﾌｫﾛｰ表))>
+    Public Sub 本部在庫ﾌｫﾛｰ_本部のないグループは該当データなしで閉じる(ByVal typ As Type)
+        subStart()
+        Dim lstMsg As New List(Of String)
+        Dim frm As Form
+        Using tmr As System.Windows.Forms.Timer = fncAnswer(lstMsg)
+            frm = fncOpen(typ, "D400", 1)
+        End Using
+        Assert.Contains(lstMsg, Function(s) s.Contains("該当するデータがありません。"))
+        Assert.False(frm.Visible)
+    End Sub
+
+    '一つ目のカラーの書込みがエラーなら、後のカラーは書かず、エラーの文言を残す
+    <Theory>
+    <InlineData(GetType(Frm本部在庫ﾌｫﾛｰ表), "A100", "mrs表4明細", "Ｆ0001", "Ｆ0002")>
+    <InlineData(GetType(Frm本部SKU在庫ﾌｫﾛｰ表), "B200", "mrs表8明細", "Ｆ00010001", "Ｆ00020001")>
+    Public Sub 本部在庫ﾌｫﾛｰ_書込エラーで後のカラーは書かない(ByVal typ As Type, ByVal strHinban As String, ByVal strGrid As String, ByVal strCol1 As String, ByVal strCol2 As String)
+        subStart()
+        Dim frm As Form = fncOpen(typ, strHinban)
+        Dim dtb As DataTable = CType(fncField(frm, "mdtb明細"), DataTable)
+        Try
+            subDbError("INSERT", "NEW.colono = 1")
+            subUI(Sub()
+                      Assert.True(fncInput(frm, strGrid, fncRow(dtb, 11), dtb.Columns.IndexOf(strCol1) - 2, 3))
+                      Assert.True(fncInput(frm, strGrid, fncRow(dtb, 11), dtb.Columns.IndexOf(strCol2) - 2, 2))
+                      subFkey(frm, 12)
+                  End Sub)
+            Assert.Equal("", fncBunpai(3))
+            Assert.Equal("配分・移動データ：書き込み中にエラーが発生しました。", fncMsg(frm))
+        Finally
+            subDbError()
+            subUI(Sub() frm.Close())
+        End Try
     End Sub
 
     '本部在庫 30 (ブルー) に 20 を配分済みで、別の店へ 11 は断り、元の値と本部・TTL の Ｆ を残す
@@ -155,6 +205,31 @@ Public Class TransferTests
                   frm.Close()
               End Sub)
         Assert.Equal("", fncBunpai(4))
+    End Sub
+
+    '移動を 0 にした F12 で削除がエラーなら、その行と後の行を残し、次の F12 で削除する
+    <Fact>
+    Public Sub 店間SKU移動表_削除エラーの移動は残して次のF12で削除()
+        subStart()
+        Dim frm As Form = fncOpen(GetType(Frm店間SKU移動表), "B200")
+        Dim dtb As DataTable = CType(fncField(frm, "mdtb明細"), DataTable)
+        Dim intCol As Integer = dtb.Columns.IndexOf("出00010001")
+        Try
+            subUI(Sub()
+                      subMove(frm, "mrs表9明細", fncRow(dtb, 1), intCol - 2, 12, 3, 13, 1)
+                      subFkey(frm, 12)
+                      subFkey(frm, 3)
+                  End Sub)
+            subDbError("DELETE", "OLD.outtenpo = 12")
+            subUI(Sub() subFkey(frm, 12))
+            Assert.Equal("1>12:1/1=3 1>13:1/1=1", fncBunpai(4))
+            subDbError()
+            subUI(Sub() subFkey(frm, 12))
+            Assert.Equal("", fncBunpai(4))
+        Finally
+            subDbError()
+            subUI(Sub() frm.Close())
+        End Try
     End Sub
 
     '渋谷店 (前 6) から 新宿店 3・池袋店 1 を、もう一度 1・2 に直す: 移動先と TTL は差分だけ動く

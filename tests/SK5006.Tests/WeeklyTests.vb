@@ -193,7 +193,7 @@ Public Class WeeklyTests
             Dim str() As String = fncCSV(frm)
             Assert.Equal("週間色別売上数(SK5006)", str(0))
             Assert.StartsWith("トップス,ブランドＡ,A100,ニットＡ,", str(3))
-            Assert.Equal({"週,ＴＴＬ,,,レッド,,,ブルー,,,", ",売,仕,在,売,仕,在,売,仕,在,"}, str.Skip(5).Take(2))
+            Assert.Equal({"週,ＴＴＬ,,,レッド,,,ブルー,,,", ",売,仕,在,売,仕,在,売,仕,在"}, str.Skip(5).Take(2))
             Assert.Equal(fnc色週(mstr週, ","), str.Skip(7).ToArray)
         Finally
             subClose(frm)
@@ -206,7 +206,7 @@ Public Class WeeklyTests
         Dim frm = fncOpen(Of Frm週間SKU売上数)("B200", Function() gFrmﾌﾟﾘﾝﾄ範囲.rbn2_2)
         Try
             Dim str() As String = fncCSV(frm)
-            Assert.Equal({"週,ＴＴＬ,,,レッド,,,,,,ブルー,,,,,,", ",,,,Ｓ,,,Ｍ,,,Ｓ,,,Ｍ,,,", ",売,仕,在,売,仕,在,売,仕,在,売,仕,在,売,仕,在,",
+            Assert.Equal({"週,ＴＴＬ,,,レッド,,,,,,ブルー,,,,,,", ",,,,Ｓ,,,Ｍ,,,Ｓ,,,Ｍ,,,", ",売,仕,在,売,仕,在,売,仕,在,売,仕,在,売,仕,在",
                           "ＴＴＬ,2,7,45,1,4,13,0,0,10,0,0,10,1,3,12", "当週,2,0,45,1,0,13,0,0,10,0,0,10,1,0,12"}, str.Skip(5).Take(5).ToArray)
             Assert.Equal({"－４,0,7,47,0,4,14,0,0,10,0,0,10,0,3,13"}, str.Skip(13))
         Finally
