@@ -20,7 +20,7 @@ Public Class BestItemForm
             Case Keys.F1 To Keys.F24
                 ' F1 to F24 map to 1 to 24, so F5 gives 5, which is F印刷. DoEvents lets the footer
                 ' repaint after the action.
-                CntFP_cntFkey_Down(CInt(e.KeyCode - Keys.F1 + 1))
+                CntFP_cntFkey_Down(e.KeyCode - Keys.F1 + 1)
                 System.Windows.Forms.Application.DoEvents()
         End Select
     End Sub
@@ -65,9 +65,9 @@ Public Class BestItemForm
         'フッダー項目にデータを出力
         Me.CntFP.mcntFPintF_FUNC(0) = True
         '台帳のF1機能は「戻る」
-        Me.CntFP.mcntFPintF_FUNC(1) = True
-        Me.CntFP.mcntFPstrL_NAME(1) = "F" & F終了
-        Me.CntFP.mcntFPstrB_NAME(1) = "戻る"
+        Me.CntFP.mcntFPintF_FUNC(F終了) = True
+        Me.CntFP.mcntFPstrL_NAME(F終了) = "F" & F終了
+        Me.CntFP.mcntFPstrB_NAME(F終了) = "戻る"
         Me.CntFP.mcntFPcolBColor(F終了) = Color.LightCoral
         Me.CntFP.mcntFPcolFColor(F終了) = Color.Black
 
@@ -211,8 +211,7 @@ Public Class BestItemForm
                     ' The report opens in PDF mode only when the save dialog returns 0. Cancel, a
                     ' refused overwrite or an error stops here with the status message already
                     ' shown.
-                    Dim siResult As Integer = Me.subPDFFile_Out
-                    If siResult = 0 Then
+                    If Me.subPDFFile_Out = 0 Then
                         gintPrintType = 3   'PDF
                         gdtb合計 = mdtb合計
                         gdtb明細 = mdtb明細
@@ -283,7 +282,7 @@ Public Class BestItemForm
         Dim intBumon As Integer
         Dim intKosu As Integer
         Dim strHINBAN As String
-        Dim mintPrevSyohnCD As Integer = 0
+        Dim mintPrevTenpoCD As Integer = 0
         Dim mlngPrevSyohnCD As Long = 0
         Dim mblnSyohn_get As Boolean
         Dim intMaker As Integer
@@ -655,7 +654,7 @@ Public Class BestItemForm
                 ' reused. Both previous values start at 0, so the first row is looked up unless
                 ' its store and code are both 0.
                 If mlngPrevSyohnCD <> gobjSyohn.mudtSYOHN(0).mlngCD Or _
-                   mintPrevSyohnCD <> gobjSyohn.mudtSYOHN(0).mintTENPO Then
+                   mintPrevTenpoCD <> gobjSyohn.mudtSYOHN(0).mintTENPO Then
                     mblnSyohn_get = gobjSyohn.fnc商品_get()
                 End If
 
@@ -674,11 +673,11 @@ Public Class BestItemForm
                         If CInt(.gudtOutTable_1.Rows(intI).Item("GBUMON")) = intBumon And _
                            CInt(.gudtOutTable_1.Rows(intI).Item("GMAKER")) = intMaker And _
                            .gudtOutTable_1.Rows(intI).Item("GHINBAN").ToString = strHINBAN Then
-                            ' Within a group, dtb最遅発生 keeps the smallest mintSSDATE and dtb最速発生
+                            ' Within a group, dtb最速発生 keeps the smallest mintSSDATE and dtb最遅発生
                             ' the largest mintESDATE. They are written to MinSSDATE and MaxESDATE
                             ' when the group is flushed.
-                            If dtb最遅発生 > gobjSyohn.mudtSYOHN(0).mintSSDATE Then dtb最遅発生 = gobjSyohn.mudtSYOHN(0).mintSSDATE
-                            If dtb最速発生 < gobjSyohn.mudtSYOHN(0).mintESDATE Then dtb最速発生 = gobjSyohn.mudtSYOHN(0).mintESDATE
+                            If dtb最速発生 > gobjSyohn.mudtSYOHN(0).mintSSDATE Then dtb最速発生 = gobjSyohn.mudtSYOHN(0).mintSSDATE
+                            If dtb最遅発生 < gobjSyohn.mudtSYOHN(0).mintESDATE Then dtb最遅発生 = gobjSyohn.mudtSYOHN(0).mintESDATE
                             dr明細("仕入数") = CDec(dr明細("仕入数")) + CDec(.gudtOutTable_1.Rows(intI).Item("TOT2_KOSU"))
                             dr明細("仕入高") = CDec(dr明細("仕入高")) + CDec(.gudtOutTable_1.Rows(intI).Item("TOT2_UKEI"))
                             dr明細("実売") = CDec(dr明細("実売")) + CDec(.gudtOutTable_1.Rows(intI).Item("TOT3_URKEI"))
@@ -695,13 +694,13 @@ Public Class BestItemForm
                             ' A changed key flushes the open row before a new one is started. dr明細
                             ' is Nothing only before the first group.
                             If Not dr明細 Is Nothing Then
-                                dr明細("MinSSDATE") = dtb最遅発生
-                                dr明細("MaxESDATE") = dtb最速発生
+                                dr明細("MinSSDATE") = dtb最速発生
+                                dr明細("MaxESDATE") = dtb最遅発生
                                 mdtb品番計.Rows.Add(dr明細)
                             End If
 
-                            dtb最遅発生 = gobjSyohn.mudtSYOHN(0).mintSSDATE
-                            dtb最速発生 = gobjSyohn.mudtSYOHN(0).mintESDATE
+                            dtb最速発生 = gobjSyohn.mudtSYOHN(0).mintSSDATE
+                            dtb最遅発生 = gobjSyohn.mudtSYOHN(0).mintESDATE
                             intBumon = CInt(.gudtOutTable_1.Rows(intI).Item("GBUMON"))
                             intMaker = CInt(.gudtOutTable_1.Rows(intI).Item("GMAKER"))
                             strHINBAN = .gudtOutTable_1.Rows(intI).Item("GHINBAN").ToString
@@ -741,7 +740,7 @@ Public Class BestItemForm
                 End If
                 ' The previous keys are updated for every row, including rows whose lookup failed
                 ' or whose date fell outside the range.
-                mintPrevSyohnCD = gobjSyohn.mudtSYOHN(0).mintTENPO
+                mintPrevTenpoCD = gobjSyohn.mudtSYOHN(0).mintTENPO
                 mlngPrevSyohnCD = gobjSyohn.mudtSYOHN(0).mlngCD
             Next
 
@@ -753,8 +752,8 @@ Public Class BestItemForm
             ' The loop flushes a group only when the next key differs, so the last group is added
             ' here.
             If Not dr明細 Is Nothing Then
-                dr明細("MinSSDATE") = dtb最遅発生
-                dr明細("MaxESDATE") = dtb最速発生
+                dr明細("MinSSDATE") = dtb最速発生
+                dr明細("MaxESDATE") = dtb最遅発生
                 mdtb品番計.Rows.Add(dr明細)
             End If
 
@@ -782,11 +781,11 @@ Public Class BestItemForm
             Me.CntFP.cntsubFP_Disp(6)
 
             intBumon = 0
-            ' Across all product numbers, dtb最遅発生 starts at the start date and moves down to the
-            ' smallest MinSSDATE. dtb最速発生 starts at the end date and moves up to the largest
+            ' Across all product numbers, dtb最速発生 starts at the start date and moves down to the
+            ' smallest MinSSDATE. dtb最遅発生 starts at the end date and moves up to the largest
             ' MaxESDATE.
-            dtb最遅発生 = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt日付From.Text, "/", ""))
-            dtb最速発生 = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt日付To.Text, "/", ""))
+            dtb最速発生 = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt日付From.Text, "/", ""))
+            dtb最遅発生 = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt日付To.Text, "/", ""))
             For intI = 0 To mdtb品番計.Rows.Count - 1
 
                 Me.CntFP.mcntFPintPbar(1) += 1
@@ -799,8 +798,8 @@ Public Class BestItemForm
                     intBumon = CInt(mdtb品番計.Rows(intI).Item("ｱｲﾃﾑ"))
                 End If
                 With mdtb品番計.Rows(intI)
-                    If dtb最遅発生 > CInt(.Item("MinSSDATE")) Then dtb最遅発生 = CInt(.Item("MinSSDATE"))
-                    If dtb最速発生 < CInt(.Item("MaxESDATE")) Then dtb最速発生 = CInt(.Item("MaxESDATE"))
+                    If dtb最速発生 > CInt(.Item("MinSSDATE")) Then dtb最速発生 = CInt(.Item("MinSSDATE"))
+                    If dtb最遅発生 < CInt(.Item("MaxESDATE")) Then dtb最遅発生 = CInt(.Item("MaxESDATE"))
 
                     dec仕入数 = CDec(.Item("仕入数"))
                     dec仕入下代 = CDec(.Item("仕入下代"))
@@ -1004,8 +1003,8 @@ Public Class BestItemForm
                 Else
                     .Item("粗利率") = (CDec(.Item("粗利高")) / CDec(.Item("実売"))) * 100
                 End If
-                If IsDate(dtb最遅発生) Then
-                    dtb最速発注 = Format(dtb最遅発生, "0000/00/00")
+                If IsDate(dtb最速発生) Then
+                    dtb最速発注 = Format(dtb最速発生, "0000/00/00")
                 Else
                     intDate = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt年月日From.Text, "/", ""))
                     If intDate = 0 Then
@@ -1014,8 +1013,8 @@ Public Class BestItemForm
                         dtb最速発注 = Format(intDate, "0000/00/00")
                     End If
                 End If
-                If IsDate(dtb最速発生) Then
-                    dtb最遅発注 = Format(dtb最速発生, "0000/00/00")
+                If IsDate(dtb最遅発生) Then
+                    dtb最遅発注 = Format(dtb最遅発生, "0000/00/00")
                 Else
                     intDate = CInt(Replace(gFrmﾌﾟﾘﾝﾄ範囲.txt年月日To.Text, "/", ""))
                     If intDate = 99999999 Then
