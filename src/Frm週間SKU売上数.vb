@@ -292,47 +292,47 @@ Partial Public Class Frm週間SKU売上数
         'Foot部の体裁設定（共通処理）
         Me.CntFP.mcntFP_Init()
         Me.CntFP.mcntFPintF_FUNC(0) = True
-        Me.CntFP.mcntFPintF_FUNC(1) = True
-        Me.CntFP.mcntFPstrL_NAME(1) = "F" & 1
-        Me.CntFP.mcntFPstrB_NAME(1) = "戻る"
-        Me.CntFP.mcntFPcolBColor(1) = System.Drawing.Color.LightCoral
-        Me.CntFP.mcntFPcolFColor(1) = System.Drawing.Color.Black
+        Me.CntFP.mcntFPintF_FUNC(F終了) = True
+        Me.CntFP.mcntFPstrL_NAME(F終了) = "F" & F終了
+        Me.CntFP.mcntFPstrB_NAME(F終了) = "戻る"
+        Me.CntFP.mcntFPcolBColor(F終了) = System.Drawing.Color.LightCoral
+        Me.CntFP.mcntFPcolFColor(F終了) = System.Drawing.Color.Black
         ' F3 and F12 start disabled; the other keys used here are enabled.
-        Me.CntFP.mcntFPintF_FUNC(3) = False
-        Me.CntFP.mcntFPstrL_NAME(3) = "F" & 3
-        Me.CntFP.mcntFPstrB_NAME(3) = "中止"
-        Me.CntFP.mcntFPcolBColor(3) = System.Drawing.Color.LightPink
-        Me.CntFP.mcntFPcolFColor(3) = System.Drawing.Color.Red
+        Me.CntFP.mcntFPintF_FUNC(F中止) = False
+        Me.CntFP.mcntFPstrL_NAME(F中止) = "F" & F中止
+        Me.CntFP.mcntFPstrB_NAME(F中止) = "中止"
+        Me.CntFP.mcntFPcolBColor(F中止) = System.Drawing.Color.LightPink
+        Me.CntFP.mcntFPcolFColor(F中止) = System.Drawing.Color.Red
 
-        Me.CntFP.mcntFPintF_FUNC(5) = True
-        Me.CntFP.mcntFPstrL_NAME(5) = "F" & 5
-        Me.CntFP.mcntFPstrB_NAME(5) = "印刷"
-        Me.CntFP.mcntFPcolBColor(5) = gcolB表示
-        Me.CntFP.mcntFPcolFColor(5) = gcolF表示
+        Me.CntFP.mcntFPintF_FUNC(F印刷) = True
+        Me.CntFP.mcntFPstrL_NAME(F印刷) = "F" & F印刷
+        Me.CntFP.mcntFPstrB_NAME(F印刷) = "印刷"
+        Me.CntFP.mcntFPcolBColor(F印刷) = gcolB表示
+        Me.CntFP.mcntFPcolFColor(F印刷) = gcolF表示
 
-        Me.CntFP.mcntFPintF_FUNC(6) = True
-        Me.CntFP.mcntFPstrL_NAME(6) = "F" & 6
-        Me.CntFP.mcntFPstrB_NAME(6) = "即印刷"
-        Me.CntFP.mcntFPcolBColor(6) = gcolB即印字
-        Me.CntFP.mcntFPcolFColor(6) = gcolF即印字
+        Me.CntFP.mcntFPintF_FUNC(F即印刷) = True
+        Me.CntFP.mcntFPstrL_NAME(F即印刷) = "F" & F即印刷
+        Me.CntFP.mcntFPstrB_NAME(F即印刷) = "即印刷"
+        Me.CntFP.mcntFPcolBColor(F即印刷) = gcolB即印字
+        Me.CntFP.mcntFPcolFColor(F即印刷) = gcolF即印字
 
-        Me.CntFP.mcntFPintF_FUNC(7) = True
-        Me.CntFP.mcntFPstrL_NAME(7) = "F" & 7
-        Me.CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ"
-        Me.CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ
-        Me.CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ
+        Me.CntFP.mcntFPintF_FUNC(FＰＤＦ) = True
+        Me.CntFP.mcntFPstrL_NAME(FＰＤＦ) = "F" & FＰＤＦ
+        Me.CntFP.mcntFPstrB_NAME(FＰＤＦ) = "ＰＤＦ"
+        Me.CntFP.mcntFPcolBColor(FＰＤＦ) = gcolBＰＤＦ
+        Me.CntFP.mcntFPcolFColor(FＰＤＦ) = gcolFＰＤＦ
 
-        Me.CntFP.mcntFPintF_FUNC(8) = True
-        Me.CntFP.mcntFPstrL_NAME(8) = "F" & 8
-        Me.CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ"
-        Me.CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ
-        Me.CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ
+        Me.CntFP.mcntFPintF_FUNC(FＣＳＶ) = True
+        Me.CntFP.mcntFPstrL_NAME(FＣＳＶ) = "F" & FＣＳＶ
+        Me.CntFP.mcntFPstrB_NAME(FＣＳＶ) = "ＣＳＶ"
+        Me.CntFP.mcntFPcolBColor(FＣＳＶ) = gcolBＣＳＶ
+        Me.CntFP.mcntFPcolFColor(FＣＳＶ) = gcolFＣＳＶ
 
-        Me.CntFP.mcntFPintF_FUNC(12) = False
-        Me.CntFP.mcntFPstrL_NAME(12) = "F" & 12
-        Me.CntFP.mcntFPstrB_NAME(12) = "表示"
-        Me.CntFP.mcntFPcolBColor(12) = gcolB表示
-        Me.CntFP.mcntFPcolFColor(12) = gcolF表示
+        Me.CntFP.mcntFPintF_FUNC(F表示) = False
+        Me.CntFP.mcntFPstrL_NAME(F表示) = "F" & F表示
+        Me.CntFP.mcntFPstrB_NAME(F表示) = "表示"
+        Me.CntFP.mcntFPcolBColor(F表示) = gcolB表示
+        Me.CntFP.mcntFPcolFColor(F表示) = gcolF表示
 
         '基準日
         Me.txt基準日.Enabled = False
@@ -920,12 +920,12 @@ Partial Public Class Frm週間SKU売上数
             ' Row 0 is filled from the first date range here; the TTL-row step at the end
             ' overwrites it again.
             w_kosu = Me.mdtbTTL.Rows(w_gint).Item("仕入数")
-            w_uri = CDec(Me.mdtb明細.Rows(i).Item("仕" & w_str明細カラムNM)) + w_kosu
-            Me.mdtb明細.Rows(i).Item("仕" & w_str明細カラムNM) = w_uri
+            w_shi = CDec(Me.mdtb明細.Rows(i).Item("仕" & w_str明細カラムNM)) + w_kosu
+            Me.mdtb明細.Rows(i).Item("仕" & w_str明細カラムNM) = w_shi
 
             w_kosu = Me.mdtbTTL.Rows(w_gint).Item("売上数")
-            w_shi = CDec(Me.mdtb明細.Rows(i).Item("売" & w_str明細カラムNM)) + w_kosu
-            Me.mdtb明細.Rows(i).Item("売" & w_str明細カラムNM) = w_shi
+            w_uri = CDec(Me.mdtb明細.Rows(i).Item("売" & w_str明細カラムNM)) + w_kosu
+            Me.mdtb明細.Rows(i).Item("売" & w_str明細カラムNM) = w_uri
 
             w_kosu = Me.mdtbTTL.Rows(w_gint).Item("在庫数")
             w_zai = CDec(Me.mdtb明細.Rows(i).Item("在" & w_str明細カラムNM)) + w_kosu

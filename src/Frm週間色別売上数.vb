@@ -471,7 +471,7 @@ Public Class Frm週間色別売上数
         Dim decurit As Decimal
         Dim decloss As Decimal
         Dim decgaku As Decimal
-        Dim decrate As Decimal
+        Dim dec在庫 As Decimal
         Dim drwork As DataRow
         Dim intii As Integer
         Dim intjj As Integer
@@ -1181,7 +1181,7 @@ Public Class Frm週間色別売上数
         For intii = 0 To mdtb明細.Rows.Count - 1
             decgaku = 0
             decval = 0
-            decrate = 0
+            dec在庫 = 0
             ' Columns 1 to 3 are the TTL block (売TTL, 仕TTL, 在TTL). Each row's TTL block is the sum
             ' over the color blocks that start at column 4 in steps of 3. This relies on every
             ' block having exactly three columns in 売, 仕, 在 order. Example: two colors with 売 3
@@ -1189,12 +1189,12 @@ Public Class Frm週間色別売上数
             For intjj = 4 To mdtb明細.Columns.Count - 1 Step 3
                 decgaku += CDec(mdtb明細.Rows(intii)(intjj))
                 decval += CDec(mdtb明細.Rows(intii)(intjj + 1))
-                decrate += CDec(mdtb明細.Rows(intii)(intjj + 2))
+                dec在庫 += CDec(mdtb明細.Rows(intii)(intjj + 2))
             Next
 
             mdtb明細.Rows(intii)(1) = decgaku
             mdtb明細.Rows(intii)(2) = decval
-            mdtb明細.Rows(intii)(3) = decrate
+            mdtb明細.Rows(intii)(3) = dec在庫
         Next
 
         ' Row 0 (TTL) is rebuilt here from rows 1 to 5, replacing what the first pass wrote into
@@ -1699,18 +1699,18 @@ Public Class Frm週間色別売上数
         'ﾒｲﾝ件数取得
         '-- ﾌﾟﾛｸﾞﾚｽﾊﾞｰ％変更 
         CntFP.mcntFPintPbar(0) = mdtb明細.Rows.Count
-        ' col is still 0 here, so the bar starts at 0 of Rows.Count.
-        CntFP.mcntFPintPbar(1) = col
+        ' rw is still 0 here, so the bar starts at 0 of Rows.Count.
+        CntFP.mcntFPintPbar(1) = rw
 
         '明細行
-        For col = 0 To mdtb明細.Rows.Count - 1
+        For rw = 0 To mdtb明細.Rows.Count - 1
 
             '-- CSV書出し中　表示
             CntFP.mcntFPintPbar(1) += 1
             CntFP.cntsubFP_Disp(6)              'Pﾊﾞｰ表示(1:0%)
 
             ' Labels follow the fixed row order set in Load; Case Else covers row 5.
-            Select Case col
+            Select Case rw
                 Case 0
                     strwork = "ＴＴＬ,"
                 Case 1
@@ -1728,9 +1728,9 @@ Public Class Frm週間色別売上数
 
             ' Writes every column from 1 on, TTL block first, then the color blocks in column
             ' order, with no trailing comma.
-            For rw = 1 To mdtb明細.Columns.Count - 1
-                strwork += mdtb明細.Rows(col)(rw).ToString.TrimEnd
-                If rw < mdtb明細.Columns.Count - 1 Then
+            For col = 1 To mdtb明細.Columns.Count - 1
+                strwork += mdtb明細.Rows(rw)(col).ToString.TrimEnd
+                If col < mdtb明細.Columns.Count - 1 Then
                     strwork += ","
                 End If
             Next
