@@ -308,7 +308,7 @@ CheckOK:
         mrs表7明細.Shortcuts.Add(Keys.Return, objAction)
 
     End Sub
-    Private Sub Frm店別色別売上在庫数_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub Frm店別SKU別売上在庫数_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         '---------------------------------------------------------------------------
         '   機能：画面表示処理
         '
@@ -546,7 +546,7 @@ CheckOK:
         Dim decData As Decimal
         Dim decTan As Decimal
         Dim DRow As DataRow
-        Dim TotalDay As Integer
+        Dim intPbar As Integer
         Dim intSDate As Integer
         Dim intEDate As Integer
         Dim intColor As Integer
@@ -558,7 +558,6 @@ CheckOK:
         Dim dataFlag As Boolean
         Dim intI As Integer
         Dim intK As Integer
-        Dim intData As Integer
         Dim colName As String
 
         '店間移動在庫表
@@ -716,7 +715,7 @@ CheckOK:
             ' The three-part key lets Find merge rows with the same store, colour and size.
             mdtbTTL.PrimaryKey = findColumn
 
-            TotalDay = fncSetPBar(10, mFrm集計明細.gudtOutTable_1.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 10)
+            intPbar = fncSetPBar(10, mFrm集計明細.gudtOutTable_1.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 10)
             '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
             'プログレスバー設定
             Me.CntFP.cntsubFP_Disp(6)      '画面
@@ -794,7 +793,7 @@ CheckOK:
             Next
             gobjSyohn.mudtSYOHN = New clsSYOHN.mclsSYOHN.Data() {}
 
-            Me.CntFP.mcntFPintPbar(1) += (TotalDay \ 2)
+            Me.CntFP.mcntFPintPbar(1) += (intPbar \ 2)
 
             Me.CntFP.cntsubFP_Disp(6)      '画面
 
@@ -821,7 +820,7 @@ CheckOK:
             mdtbTTL.Clear()
             mdtbTTL = newDT
 
-            TotalDay = fncSetPBar(30, mdtbTTL.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 10)
+            intPbar = fncSetPBar(30, mdtbTTL.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 10)
             '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
             'プログレスバー設定
             Me.CntFP.cntsubFP_Disp(6)      '画面
@@ -872,7 +871,7 @@ CheckOK:
 
             Next
 
-            Me.CntFP.mcntFPintPbar(1) += (TotalDay \ 2)
+            Me.CntFP.mcntFPintPbar(1) += (intPbar \ 2)
 
             Me.CntFP.cntsubFP_Disp(6)      '画面
 
@@ -903,7 +902,7 @@ CheckOK:
             .gintDataTableNo = 2  '売上POSの値を使用する
             .ShowDialog()
 
-            TotalDay = fncSetPBar(50, .gudtOutTable_2.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 30)
+            intPbar = fncSetPBar(50, .gudtOutTable_2.Rows.Count, Me.CntFP.mcntFPintPbar(0), Me.CntFP.mcntFPintPbar(1), 30)
             '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
             'プログレスバー設定
             Me.CntFP.cntsubFP_Disp(6)      '画面
@@ -950,10 +949,9 @@ CheckOK:
                     '
                     '列に値を設定する
                     '
-                    intData = CInt(mFrm集計明細.gudtOutTable_2.Rows(intK).Item("GTENPO"))
                     ' Only rows whose GTENPO is a listed store are added. Stores outside the
                     ' chosen groups still cause columns to be created but add no values.
-                    findKeys(0) = intData
+                    findKeys(0) = CInt(mFrm集計明細.gudtOutTable_2.Rows(intK).Item("GTENPO"))
                     DRow = mdtb明細.Rows.Find(findKeys)
                     If Not DRow Is Nothing Then
 
@@ -982,7 +980,7 @@ CheckOK:
 
         End With
 
-        Me.CntFP.mcntFPintPbar(1) += (TotalDay \ 3)
+        Me.CntFP.mcntFPintPbar(1) += (intPbar \ 3)
 
         Me.CntFP.cntsubFP_Disp(6)      '画面
 
@@ -998,7 +996,7 @@ CheckOK:
             mdtb明細.Rows(0)(intI) = decData
         Next
 
-        Me.CntFP.mcntFPintPbar(1) += (TotalDay \ 3)
+        Me.CntFP.mcntFPintPbar(1) += (intPbar \ 3)
 
         Me.CntFP.cntsubFP_Disp(6)      '画面
 

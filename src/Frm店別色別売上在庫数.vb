@@ -135,7 +135,7 @@ Public Class Frm店別色別売上在庫数
     '------------------------------------------------------------------------------------
     Private Sub Frm店別色別売上在庫数_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
-        Dim astrNewText(0) As MKeyAction
+        Dim objAction(0) As MKeyAction
         Me.Cursor = Cursors.WaitCursor
         mrs表3明細.Redraw = False
 
@@ -322,9 +322,9 @@ NEXT_TENPO:
         Next
 
         ' Enter in the detail sheet is mapped to MKeyAction.Stop.
-        astrNewText(0) = MKeyAction.Stop     'カーソルを指定された移動方向のセル書式の最後に移動
+        objAction(0) = MKeyAction.Stop     'カーソルを指定された移動方向のセル書式の最後に移動
         mrs表3明細.Shortcuts.Add( _
-                    Keys.Enter, astrNewText)
+                    Keys.Enter, objAction)
 
     End Sub
 
@@ -557,7 +557,7 @@ NEXT_TENPO:
     '------------------------------------------------------------------------------------
     Private Function fnc明細集計() As Boolean
 
-        Dim ii As Integer, Synohn As String
+        Dim ii As Integer, colName As String
         Dim wsum As Decimal, val As Decimal
         Dim dr As DataRow
         Dim i As Integer, N As Integer, Fcell As Integer
@@ -595,8 +595,8 @@ NEXT_TENPO:
         Next
         dr = mdtb合計.NewRow
         For ii = 0 To SelRow.Table.Columns.Count - 1
-            Synohn = SelRow.Table.Columns(ii).ColumnName
-            dr.Item(Synohn) = SelRow(Synohn)
+            colName = SelRow.Table.Columns(ii).ColumnName
+            dr.Item(colName) = SelRow(colName)
         Next
         mdtb合計.Rows.Add(dr)
 
@@ -820,7 +820,7 @@ NEXT_TENPO:
         rtn = fncSetPBar(30, mFrm集計明細.gudtOutTable_1.Rows.Count, _
                                  CntFP.mcntFPintPbar(0), CntFP.mcntFPintPbar(1), 30)
         CntFP.cntsubFP_Disp(6)
-        Synohn = Nothing
+        colName = Nothing
         ' ii stays 0, so this pass writes only into the TTL row. The column total step at the end
         ' overwrites row 0 with the sum of the store rows.
         i = -1
@@ -828,22 +828,22 @@ NEXT_TENPO:
         For N = 0 To mdtbTTL.Rows.Count - 1
             CntFP.mcntFPintPbar(1) += 1
             CntFP.cntsubFP_Disp(6)
-            ' i starts at -1, so the first row always calls subAddColumns and sets Synohn.
+            ' i starts at -1, so the first row always calls subAddColumns and sets colName.
             If i <> CInt(mdtbTTL.Rows(N).Item("カラー")) Then
                 i = CInt(mdtbTTL.Rows(N).Item("カラー"))
-                subAddColumns(i, Synohn)
+                subAddColumns(i, colName)
             End If
             val = CDec(mdtbTTL.Rows(N).Item("仕入数"))
-            wsum = CDec(mdtb明細.Rows(ii).Item("仕" & Synohn)) + val
-            mdtb明細.Rows(ii).Item("仕" & Synohn) = wsum
+            wsum = CDec(mdtb明細.Rows(ii).Item("仕" & colName)) + val
+            mdtb明細.Rows(ii).Item("仕" & colName) = wsum
 
             val = CDec(mdtbTTL.Rows(N).Item("売上数"))
-            wsum = CDec(mdtb明細.Rows(ii).Item("売" & Synohn)) + val
-            mdtb明細.Rows(ii).Item("売" & Synohn) = wsum
+            wsum = CDec(mdtb明細.Rows(ii).Item("売" & colName)) + val
+            mdtb明細.Rows(ii).Item("売" & colName) = wsum
 
             val = CDec(mdtbTTL.Rows(N).Item("在庫数"))
-            wsum = CDec(mdtb明細.Rows(ii).Item("在" & Synohn)) + val
-            mdtb明細.Rows(ii).Item("在" & Synohn) = wsum
+            wsum = CDec(mdtb明細.Rows(ii).Item("在" & colName)) + val
+            mdtb明細.Rows(ii).Item("在" & colName) = wsum
 
         Next
         CntFP.mcntFPintPbar(1) += rtn \ 2
@@ -887,7 +887,7 @@ NEXT_TENPO:
         ReDim FindKey(0)
         Keys(0) = mdtb明細.Columns("店舗CD")
         mdtb明細.PrimaryKey = Keys
-        Synohn = Nothing
+        colName = Nothing
         i = -1
         ReDim gobjSyohn.mudtSYOHN(0)
 
@@ -913,20 +913,20 @@ NEXT_TENPO:
                     ' name.
                     If i <> gobjSyohn.mudtSYOHN(0).mintCOLONO Then
                         i = gobjSyohn.mudtSYOHN(0).mintCOLONO
-                        subAddColumns(i, Synohn)
+                        subAddColumns(i, colName)
                     End If
 
                     val = CDec(mFrm集計明細.gudtOutTable_2.Rows(ii).Item("TOT2_KOSU"))
-                    wsum = CDec(dr("仕" & Synohn)) + val
-                    dr("仕" & Synohn) = wsum
+                    wsum = CDec(dr("仕" & colName)) + val
+                    dr("仕" & colName) = wsum
 
                     val = CDec(mFrm集計明細.gudtOutTable_2.Rows(ii).Item("TOT3_KOSU"))
-                    wsum = CDec(dr("売" & Synohn)) + val
-                    dr("売" & Synohn) = wsum
+                    wsum = CDec(dr("売" & colName)) + val
+                    dr("売" & colName) = wsum
 
                     val = CDec(mFrm集計明細.gudtOutTable_2.Rows(ii).Item("TOT1_KOSU"))
-                    wsum = CDec(dr("在" & Synohn)) + val
-                    dr("在" & Synohn) = wsum
+                    wsum = CDec(dr("在" & colName)) + val
+                    dr("在" & colName) = wsum
                 End If
             End If
             buf2 = gobjSyohn.mudtSYOHN(0).mintTENPO
@@ -1025,7 +1025,7 @@ NEXT_TENPO:
         Dim dr As DataRow
         Dim Keys(0) As DataColumn
         Dim FindKey(0) As Object
-        Dim Synohn As String
+        Dim strField As String
         ' ColName is the colour code padded to four digits, e.g. 12 gives "0012" and columns
         ' 売0012, 仕0012 and 在0012. It is set before the existence check, so callers get the name
         ' even when the colour already has columns.
@@ -1098,8 +1098,8 @@ NEXT_TENPO:
         '明細行にカラムを追加
         '------------------------------
         For ix = mdtb明細.Columns.Count To mrs表3明細.Template.Cells.MaxColumns + 1
-            Synohn = mrs表3明細.Template.Cells(ix - 2, 0).DataField
-            mdtb明細.Columns.Add(Synohn, GetType(Decimal))
+            strField = mrs表3明細.Template.Cells(ix - 2, 0).DataField
+            mdtb明細.Columns.Add(strField, GetType(Decimal))
         Next ix
         Keys(0) = mdtb明細.Columns("店舗CD")
         mdtb明細.PrimaryKey = Keys

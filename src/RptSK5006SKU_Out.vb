@@ -644,7 +644,7 @@ Public Class RptSK5006SKU_Out
         Fields.Add("在庫11")
 
         ' Stamped once, so these values are the same on every page.
-        Fields("PGMID").Value = gstrPGMID                                                                '###867
+        Fields("PGMID").Value = gstrPGMID
         Fields("VER").Value = gstrVER
         ' "#0" always prints at least one digit, e.g. 0 prints as "0" and 42 as "42".
         Fields("SEQ").Value = Format(gobjCommDB.mintPrintSEQ_999, "#0")
@@ -675,7 +675,7 @@ Public Class RptSK5006SKU_Out
 
         ' True once every row has been fed. With zero rows it is true on the first call, so no
         ' detail row prints.
-        If mintI > (mintDitailMax - 1) Then                         '###964
+        If mintI > (mintDitailMax - 1) Then
             eArgs.EOF = True                                        '処理終了
             Exit Sub
         End If
