@@ -122,7 +122,7 @@ Public Class Frm本部SKU在庫ﾌｫﾛｰ表
         ' to mode 1.
         If e.KeyCode = Keys.ShiftKey Then
             CntFP.cntsubFP_Disp(2)
-        ElseIf (e.KeyCode >= 112) And (e.KeyCode <= 135) Then
+        ElseIf (e.KeyCode >= Keys.F1) And (e.KeyCode <= Keys.F24) Then
             ' Key codes 112 to 135 are F1 to F24; subtracting 111 gives function number 1 to 24.
             CntFP.cntFkey_Down_Chk((e.KeyCode - 111))
         End If

@@ -313,48 +313,48 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
     'ファンクションキー表示
     CntFP.mcntFP_Init()
     CntFP.mcntFPintF_FUNC(0) = True
-    CntFP.mcntFPintF_FUNC(1) = True
-    CntFP.mcntFPstrL_NAME(1) = "F" & F終了
-    CntFP.mcntFPstrB_NAME(1) = "戻る"
-    CntFP.mcntFPcolBColor(1) = Color.LightCoral
-    CntFP.mcntFPcolFColor(1) = Color.Black
+    CntFP.mcntFPintF_FUNC(F終了) = True
+    CntFP.mcntFPstrL_NAME(F終了) = "F" & F終了
+    CntFP.mcntFPstrB_NAME(F終了) = "戻る"
+    CntFP.mcntFPcolBColor(F終了) = Color.LightCoral
+    CntFP.mcntFPcolFColor(F終了) = Color.Black
 
-    CntFP.mcntFPintF_FUNC(3) = True
-    CntFP.mcntFPstrL_NAME(3) = "F" & F中止
-    CntFP.mcntFPstrB_NAME(3) = "中止"
-    CntFP.mcntFPcolBColor(3) = Color.LightPink
-    CntFP.mcntFPcolFColor(3) = Color.Red
+    CntFP.mcntFPintF_FUNC(F中止) = True
+    CntFP.mcntFPstrL_NAME(F中止) = "F" & F中止
+    CntFP.mcntFPstrB_NAME(F中止) = "中止"
+    CntFP.mcntFPcolBColor(F中止) = Color.LightPink
+    CntFP.mcntFPcolFColor(F中止) = Color.Red
 
     ' F5 to F8 are enabled only when gblnPrint is set.
-    CntFP.mcntFPintF_FUNC(5) = gblnPrint
-    CntFP.mcntFPstrL_NAME(5) = "F" & F印刷
-    CntFP.mcntFPstrB_NAME(5) = "印刷"
-    CntFP.mcntFPcolBColor(5) = gcolB表示
-    CntFP.mcntFPcolFColor(5) = gcolF表示
+    CntFP.mcntFPintF_FUNC(F印刷) = gblnPrint
+    CntFP.mcntFPstrL_NAME(F印刷) = "F" & F印刷
+    CntFP.mcntFPstrB_NAME(F印刷) = "印刷"
+    CntFP.mcntFPcolBColor(F印刷) = gcolB表示
+    CntFP.mcntFPcolFColor(F印刷) = gcolF表示
 
-    CntFP.mcntFPintF_FUNC(6) = gblnPrint
-    CntFP.mcntFPstrL_NAME(6) = "F" & F即印刷
-    CntFP.mcntFPstrB_NAME(6) = "即印刷"
-    CntFP.mcntFPcolBColor(6) = gcolB即印字
-    CntFP.mcntFPcolFColor(6) = gcolF即印字
+    CntFP.mcntFPintF_FUNC(F即印刷) = gblnPrint
+    CntFP.mcntFPstrL_NAME(F即印刷) = "F" & F即印刷
+    CntFP.mcntFPstrB_NAME(F即印刷) = "即印刷"
+    CntFP.mcntFPcolBColor(F即印刷) = gcolB即印字
+    CntFP.mcntFPcolFColor(F即印刷) = gcolF即印字
 
-    CntFP.mcntFPintF_FUNC(7) = gblnPrint
-    CntFP.mcntFPstrL_NAME(7) = "F" & FＰＤＦ
-    CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ"
-    CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ
-    CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ
+    CntFP.mcntFPintF_FUNC(FＰＤＦ) = gblnPrint
+    CntFP.mcntFPstrL_NAME(FＰＤＦ) = "F" & FＰＤＦ
+    CntFP.mcntFPstrB_NAME(FＰＤＦ) = "ＰＤＦ"
+    CntFP.mcntFPcolBColor(FＰＤＦ) = gcolBＰＤＦ
+    CntFP.mcntFPcolFColor(FＰＤＦ) = gcolFＰＤＦ
 
-    CntFP.mcntFPintF_FUNC(8) = gblnPrint
-    CntFP.mcntFPstrL_NAME(8) = "F" & FＣＳＶ
-    CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ"
-    CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ
-    CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ
+    CntFP.mcntFPintF_FUNC(FＣＳＶ) = gblnPrint
+    CntFP.mcntFPstrL_NAME(FＣＳＶ) = "F" & FＣＳＶ
+    CntFP.mcntFPstrB_NAME(FＣＳＶ) = "ＣＳＶ"
+    CntFP.mcntFPcolBColor(FＣＳＶ) = gcolBＣＳＶ
+    CntFP.mcntFPcolFColor(FＣＳＶ) = gcolFＣＳＶ
 
-    CntFP.mcntFPintF_FUNC(11) = True
-    CntFP.mcntFPstrL_NAME(11) = "F" & F配分印字
-    CntFP.mcntFPstrB_NAME(11) = "配分印字"
-    CntFP.mcntFPcolBColor(11) = gcolB配分印字
-    CntFP.mcntFPcolFColor(11) = gcolF配分印字
+    CntFP.mcntFPintF_FUNC(F配分印字) = True
+    CntFP.mcntFPstrL_NAME(F配分印字) = "F" & F配分印字
+    CntFP.mcntFPstrB_NAME(F配分印字) = "配分印字"
+    CntFP.mcntFPcolBColor(F配分印字) = gcolB配分印字
+    CntFP.mcntFPcolFColor(F配分印字) = gcolF配分印字
 
     CntFP.mcntFPintF_FUNC(F実行) = True
     CntFP.mcntFPstrL_NAME(F実行) = "F" & F実行
@@ -611,7 +611,7 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
     Dim nintCount1, nintCount2 As Integer
 
     Dim mstrColName1 As String
-    Dim mdecTANKA As Decimal
+    Dim mdec仕入数 As Decimal
     Dim mdec金額, mdec数量 As Decimal
     Dim mintTMP As Integer
     Dim mdtv As DataView
@@ -911,9 +911,9 @@ Public Class Frm本部在庫ﾌｫﾛｰ表
       CntFP.cntsubFP_Disp(6)
 
       mint色NO = CInt(mdtbTTL.Rows(nintCount1)("カラー"))
-      mdecTANKA = CDec(mdtbTTL.Rows(nintCount1)("仕入数"))
-      ' mdecTANKA carries 仕入数, which subAddColumns shows in header row 1.
-      subAddColumns(mint色NO, mstrColName1, mdecTANKA)
+      mdec仕入数 = CDec(mdtbTTL.Rows(nintCount1)("仕入数"))
+      ' subAddColumns shows mdec仕入数 in header row 1.
+      subAddColumns(mint色NO, mstrColName1, mdec仕入数)
 
       '------------------------------------------------
       ' データセット
