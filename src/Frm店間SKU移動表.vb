@@ -1167,7 +1167,7 @@ Set_siten:
 
         ' Template column c shows data column c+2, so inCol+1 is the 前 column. Its name is 前 plus
         ' the 8-digit code: "前00120003" gives "00120003", which is color 12 and size 3.
-        strWk = Mid(mdtb明細.Columns(inCol + 1).ColumnName.ToString, 2, 8)
+        strWk = Mid(mdtb明細.Columns(inCol + 1).ColumnName, 2, 8)
         mobj移動先設定.gintColor = CInt(Mid(strWk, 1, 4))
         mobj移動先設定.gintSize = CInt(Mid(strWk, 5, 4))
         mobj移動先設定.dgv移動先店舗.Rows.Clear()

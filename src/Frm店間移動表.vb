@@ -66,7 +66,7 @@ Public Class Frm店間移動表
     '   備考        : 
     '               :              
     '---------------------------------------------------------------------
-    Private Sub Frm店別色別売上在庫数_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Frm店間移動表_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         'shiftKeyDown
         If e.KeyCode = Keys.ShiftKey Then
             ' The key panel switches to display mode 2 while Shift is held and back to 1 on
@@ -89,7 +89,7 @@ Public Class Frm店間移動表
     '   備考        : 
     '               :              
     '---------------------------------------------------------------------
-    Private Sub Frm店別色別売上在庫数_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub Frm店間移動表_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         'shiftKeyDown
         If e.KeyCode = Keys.ShiftKey Then
             CntFP.cntsubFP_Disp(1)
@@ -107,7 +107,7 @@ Public Class Frm店間移動表
     '   備考        : 
     '               :              
     '---------------------------------------------------------------------
-    Private Sub Frm店別色別売上在庫数_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm店間移動表_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim KAC(0) As MKeyAction
 
@@ -295,7 +295,7 @@ Public Class Frm店間移動表
     '   備考        : 
     '               :              
     '---------------------------------------------------------------------
-    Private Sub Frm店別色別売上在庫数_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub Frm店間移動表_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         'ヘッダー
         gHeaderTitle = gudt項目Data(82).mstrMemo1.TrimEnd
@@ -1343,7 +1343,7 @@ Public Class Frm店間移動表
         ' The 前 column name is 前 followed by the four-digit colour code, e.g. "前0012" gives
         ' "0012". That code is used both as the colour key and to build the 入 and 後 column names
         ' below.
-        StrWork = Mid(mdtb明細.Columns(i列 + 1).ColumnName.ToString, 2, 4)
+        StrWork = Mid(mdtb明細.Columns(i列 + 1).ColumnName, 2, 4)
 
         mobj移動先設定.gintColor = CInt(StrWork)
         mobj移動先設定.gintSize = 0
