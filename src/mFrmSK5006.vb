@@ -1213,7 +1213,7 @@ Public Class mFrmSK5006
                     If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
                         .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
-                        .mclMCalender1.SelectionEnd = Format$(Int(gintSTART_Date), "0000/00/00")
+                        .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
                     .Text = "年月日の選択"
                 Case 71
@@ -1223,7 +1223,7 @@ Public Class mFrmSK5006
                     If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
                         .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
-                        .mclMCalender1.SelectionEnd = Format$(Int(gintSTART_Date), "0000/00/00")
+                        .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
                     .Text = "年月日の選択"
                 Case 89
@@ -1231,7 +1231,7 @@ Public Class mFrmSK5006
                     .Top = gudt項目Data(89).mintPosY + 21 + 2
                     .Left = gudt項目Data(89).mintPosX + 277 + 2
                     If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
+                        .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
@@ -1242,7 +1242,7 @@ Public Class mFrmSK5006
                     .Top = gudt項目Data(95).mintPosY + 21 + 5
                     .Left = gudt項目Data(95).mintPosX + 277 + 10
                     If IsDate(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")) Then
-                        .mclMCalender1.SelectionEnd = Format$(Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00"), "")
+                        .mclMCalender1.SelectionEnd = Format$(Val(Replace(CType(objDate, TextBox).Text, "/", "")), "0000/00/00")
                     Else
                         .mclMCalender1.SelectionEnd = Format$(gintSTART_Date, "0000/00/00")
                     End If
