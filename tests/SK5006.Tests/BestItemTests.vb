@@ -57,8 +57,7 @@ Public Class BestItemTests
 
     'フッダーの文言
     Private Shared Function fncMsg(ByVal frm As BestItemForm) As String
-        Dim fp As cntFkeyPanel.cntFkeyPanel = CType(frm.GetType.GetProperty("CntFP", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm), cntFkeyPanel.cntFkeyPanel)
-        Return fp.mcntFPstrMsg
+        Return CType(frm.GetType.GetProperty("CntFP", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm), cntFkeyPanel.cntFkeyPanel).mcntFPstrMsg
     End Function
 
     Private Shared Function fnc行(ByVal dtb As DataTable, ByVal str品番 As String) As DataRow
@@ -225,9 +224,9 @@ Public Class BestItemTests
         Directory.CreateDirectory(strDir)
         Dim strFile As String = Path.Combine(strDir, "best.csv")
         Dim frm As BestItemForm = fnc表示()
-        Dim fncKey = Sub(k As Keys) subUI(Sub() fncCall(frm, "BestItemForm_KeyDown", frm, New KeyEventArgs(k)))
+        Dim subKey = Sub(k As Keys) subUI(Sub() fncCall(frm, "BestItemForm_KeyDown", frm, New KeyEventArgs(k)))
         subUI(Sub() sub保存ダイアログ(strFile))
-        fncKey(Keys.F8)
+        subKey(Keys.F8)
         Dim strLine() As String = File.ReadAllLines(strFile & If(File.Exists(strFile), "", ".CSV"), Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal("アイテム別ベスト品番一覧(SK5006)", strLine(0))
         Assert.Equal("事業部/店舗指定 :東京", strLine(2))
@@ -244,9 +243,9 @@ Public Class BestItemTests
 
         '保存ダイアログの取消はメッセージ 21、F1 で戻る
         subUI(Sub() sub保存ダイアログ(Nothing))
-        fncKey(Keys.F8)
+        subKey(Keys.F8)
         Assert.Equal("書出しを中止しました。", fncMsg(frm))
-        fncKey(Keys.F1)
+        subKey(Keys.F1)
         Assert.False(frm.Visible)
         Directory.Delete(strDir, True)
     End Sub
