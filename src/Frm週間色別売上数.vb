@@ -769,7 +769,7 @@ Public Class Frm週間色別売上数
             '-- データ無しのメッセージ
             If mdtbTTL.Rows.Count = 0 Then
                 ' No row matched a known product. The form is closed and False is returned;
-                ' nothing below runs, so mdtb明細 is not rebound, and the callers ignore the result.
+                ' nothing below runs, so mdtb明細 is not rebound. Shown stops on the result; F3 and F表示 ignore it.
                 gobjCommDB.FncGET_MSG(15, 0)
                 MsgBox(gobjCommDB.mstrMsg_1, MsgBoxStyle.OkOnly, "確認")
                 Me.Close()
